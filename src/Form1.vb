@@ -326,7 +326,7 @@ Public Class Form1
                         ' (byteNumber - 5) * 2 bytes, so byteNumber 10 leaves 10 bytes of text.
                         ' Versions that are neither V0 nor V2 or later match no branch, so they
                         ' keep tick 0 and empty text.
-                        If e.Version() = ProtocolVersion.V0 Then
+                        If e.Version = ProtocolVersion.V0 Then
                             tick = BitConverter.ToUInt32(e.Message, i + 8)
                             ' The code page follows the UI culture of this thread, not anything
                             ' the terminal sends. Under ja-JP it is 932 (Shift-JIS), otherwise
@@ -808,7 +808,7 @@ Public Class Form1
     End Sub
 
     Private Sub HelpToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles HelpToolStripMenuItem.Click
-        Dim frm As Form = New FormHelp()
+        Dim frm As Form = New Form2()
         frm.ShowDialog()
         frm.Dispose()
     End Sub
@@ -898,8 +898,8 @@ Public Class Form1
 
     Private Sub ButtonCapture_Click(sender As Object, e As EventArgs) Handles ButtonCapture.Click
         For Each port As ComportManager.OpenedPort In ComportMngr.openedPorts
-            If port.Type = ComportManager.PortType.Uart Then
-                ' Only UART ports get a capture window, one per port name. A second click restores
+            If port.Type = ComportManager.PortType.PORT_BLUETOOTH Then
+                ' Only Bluetooth ports get a capture window, one per port name. A second click restores
                 ' and activates the existing window.
                 If CurrentCaptures(port.Com.portName) Is Nothing Then            'create
                     Dim frmChild As FormCapture = New FormCapture()

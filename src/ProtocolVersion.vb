@@ -9,4 +9,5 @@ Public Enum ProtocolVersion
     V0 = 1
     V1 = 2
     V2 = 3
+    V3 = 4
 End Enum
