@@ -68,11 +68,12 @@ Public Class FormCapture
                 FrameCount = FrameCount + 1
             Loop
 
-            'const Unmanaged Data to Managed Bitmap File
+            'const Frame Data to Managed Bitmap File
             'Bitmap clear and copy return Garbage. Graphics.Clear & DrawImage method is used.
-            Dim UnmanagedPtr As IntPtr = Marshal.AllocHGlobal(61440)
-            Marshal.Copy(BitmapCaptureArray, 0, UnmanagedPtr, 61440)
-            Dim bmpCapture As New Bitmap(128, 160, 128 * 3, PixelFormat.Format24bppRgb, UnmanagedPtr)
+            Dim bmpCapture As New Bitmap(128, 160, PixelFormat.Format24bppRgb)
+            Dim bits As BitmapData = bmpCapture.LockBits(New Rectangle(0, 0, 128, 160), ImageLockMode.WriteOnly, PixelFormat.Format24bppRgb)
+            Marshal.Copy(BitmapCaptureArray, 0, bits.Scan0, 61440)
+            bmpCapture.UnlockBits(bits)
 
             ' Nearest-neighbour sampling with half-pixel offset keeps device pixels as sharp
             ' squares at 2x and 4x without an edge shift.
@@ -82,7 +83,6 @@ Public Class FormCapture
             g.DrawImage(bmpCapture, 0, 0, canvas.Width, canvas.Height)
 
             PictureBoxScreen.Refresh()
-            Marshal.FreeHGlobal(UnmanagedPtr)
 
             bmpCapture.Dispose()
 
@@ -189,11 +189,12 @@ Public Class FormCapture
         g = Graphics.FromImage(canvas)
         PictureBoxScreen.Image = canvas
 
-        'const Unmanaged Data to Managed Bitmap File
+        'const Frame Data to Managed Bitmap File
         'Bitmap clear and copy return Garbage. Graphics.Clear & DrawImage method is used.
-        Dim UnmanagedPtr As IntPtr = Marshal.AllocHGlobal(61440)
-        Marshal.Copy(BitmapCaptureArray, 0, UnmanagedPtr, 61440)
-        Dim bmpCapture As New Bitmap(128, 160, 128 * 3, PixelFormat.Format24bppRgb, UnmanagedPtr)
+        Dim bmpCapture As New Bitmap(128, 160, PixelFormat.Format24bppRgb)
+        Dim bits As BitmapData = bmpCapture.LockBits(New Rectangle(0, 0, 128, 160), ImageLockMode.WriteOnly, PixelFormat.Format24bppRgb)
+        Marshal.Copy(BitmapCaptureArray, 0, bits.Scan0, 61440)
+        bmpCapture.UnlockBits(bits)
 
         g.PixelOffsetMode = Drawing2D.PixelOffsetMode.Half
         g.InterpolationMode = Drawing2D.InterpolationMode.NearestNeighbor
@@ -201,7 +202,6 @@ Public Class FormCapture
         g.DrawImage(bmpCapture, 0, 0, canvas.Width, canvas.Height)
 
         PictureBoxScreen.Refresh()
-        Marshal.FreeHGlobal(UnmanagedPtr)
 
         bmpCapture.Dispose()
     End Sub

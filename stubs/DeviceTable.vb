@@ -31,13 +31,23 @@ Friend Class DeviceTable
         Return Read(Path.Combine(Folder, port & ".txt"))
     End Function
 
-    Public Shared Sub Write(ByVal entry As Dictionary(Of String, String))
+    ''' <summary>
+    ''' Plugs in a scanner: its entry, as Windows' device manager and its radio would report it.
+    ''' </summary>
+    Public Shared Sub Write(ByVal port As String, ByVal type As String, ByVal serial As String, ByVal tcpPort As Integer)
+        Dim lines As New List(Of String) From {"Port=" & port, "Type=" & type, "TcpPort=" & tcpPort}
+        If type = "BT" Then
+            lines.Add("DeviceID=BTHENUM\{00001101-0000-1000-8000-00805F9B34FB}_LOCALMFG&0002\7&1A2B3C4D&0&000000000000_00000001")
+            lines.Add("HardwareID=BTHENUM\{00001101-0000-1000-8000-00805F9B34FB}_LOCALMFG&0002")
+            lines.Add("Name=Standard Serial over Bluetooth link (" & port & ")")
+        Else
+            lines.Add("DeviceID=USB\VID_065A&PID_A002\" & serial)
+            lines.Add("HardwareID=USB\VID_065A&PID_A002&REV_5000")
+            lines.Add("Name=USB Serial Device (" & port & ")")
+        End If
+        lines.Add("DeviceName=OPH-5000i[" & serial & "]")
         Directory.CreateDirectory(Folder)
-        Dim lines As New List(Of String)
-        For Each pair As KeyValuePair(Of String, String) In entry
-            lines.Add(pair.Key & "=" & pair.Value)
-        Next
-        File.WriteAllLines(Path.Combine(Folder, entry("Port") & ".txt"), lines)
+        File.WriteAllLines(Path.Combine(Folder, port & ".txt"), lines)
     End Sub
 
     Public Shared Sub Remove(ByVal port As String)

@@ -60,4 +60,36 @@ Friend Module Ui
         WaitFor(Function() frm.ComportMngr IsNot Nothing, "main window loaded")
         Return frm
     End Function
+
+    ''' <summary>
+    ''' Runs a test on the main window with USB ticked and a stand-in USB scanner's port (COM7)
+    ''' opened; closes both afterwards.
+    ''' </summary>
+    Public Sub WithUsbScanner(ByVal test As Action(Of Form1, ScannerPeer))
+        Using scanner As New ScannerPeer("COM7", "USB", "123456")
+            Dim frm As Form1 = ShowMain()
+            Try
+                frm.CB_Usb.Checked = True
+                scanner.Accept()
+                test(frm, scanner)
+            Finally
+                frm.Close()
+            End Try
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' Hands the form a window message, as Windows or another program would.
+    ''' </summary>
+    Public Sub SendMessage(ByVal frm As Form, ByVal msg As Integer, ByVal wParam As IntPtr, ByVal lParam As IntPtr)
+        Dim m As Message = Message.Create(frm.Handle, msg, wParam, lParam)
+        frm.GetType().GetMethod("WndProc", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(frm, New Object() {m})
+    End Sub
+
+    ''' <summary>
+    ''' The grid's cells, one row a string array: No, ID_Seq, PSW, Tick, Color, Message.
+    ''' </summary>
+    Public Function GridRows(ByVal frm As Form1) As List(Of String())
+        Return frm.DataGridView1.Rows.Cast(Of DataGridViewRow)().Select(Function(r) r.Cells.Cast(Of DataGridViewCell)().Select(Function(c) Convert.ToString(c.Value, Globalization.CultureInfo.InvariantCulture)).ToArray()).ToList()
+    End Function
 End Module
