@@ -95,11 +95,11 @@ Public Class Form1
                 Me.Close()
                 Exit Sub
             End If
-            ' AgreeEULA is set only when the agreement dialog was shown and accepted during this
-            ' load, and it decides whether search history is saved on close.
-            AgreeEULA = True
             frm.Dispose()
         End If
+        ' AgreeEULA is set once the agreement is accepted, now or in an earlier run, and it decides
+        ' whether search history is saved on close.
+        AgreeEULA = True
 
         AppLoadPath = GetAppLoadPath()
         ' The loader button is offered only when a path was found.
