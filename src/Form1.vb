@@ -867,12 +867,10 @@ Public Class Form1
             DataGridView1.Visible = False
             Me.SuspendLayout()
 
-            ' This walks only the rows that are not visible, skipping the ones already shown.
-            Dim index As Integer = DataGridView1.Rows.GetFirstRow(DataGridViewElementStates.None, DataGridViewElementStates.Visible)
-            While (index >= 0)
-                DataGridView1.Rows(index).Visible = True
-                index = DataGridView1.Rows.GetNextRow(index, DataGridViewElementStates.None, DataGridViewElementStates.Visible)
-            End While
+            ' Only the rows that are not visible are changed, skipping the ones already shown.
+            For Each row As DataGridViewRow In DataGridView1.Rows
+                If Not row.Visible Then row.Visible = True
+            Next
 
             Me.ResumeLayout()
 
