@@ -57,6 +57,15 @@ Friend Class ScannerPeer
     End Function
 
     ''' <summary>
+    ''' Sends one V0 frame of records numbered from firstSeq, ticks a second apart, and checks that
+    ''' it is acknowledged.
+    ''' </summary>
+    Public Sub SendLog(ByVal firstSeq As UInteger, ByVal ParamArray texts As String())
+        Dim records = texts.Select(Function(t, k) Record(firstSeq + CUInt(k), 1, 1000UL * CULng(k + 1), t, False)).ToArray()
+        Assert.Equal(Ack, SendFrame(Frame(0, 0, records)))
+    End Sub
+
+    ''' <summary>
     ''' True once the program has closed its end of the link.
     ''' </summary>
     Public Function Closed() As Boolean

@@ -30,10 +30,10 @@ Friend Module Ui
     ''' <summary>
     ''' Answers the next form of type T that is shown (a modal dialog) from a timer.
     ''' </summary>
-    Public Function Answer(Of T As Form)(ByVal act As Action(Of T)) As System.Windows.Forms.Timer
+    Public Function Answer(Of T As Form)(ByVal act As Action(Of T), Optional ByVal title As String = Nothing) As System.Windows.Forms.Timer
         Dim tm As New System.Windows.Forms.Timer With {.Interval = 50}
         AddHandler tm.Tick, Sub()
-                                Dim frm As T = Application.OpenForms.OfType(Of T)().FirstOrDefault(Function(f) f.Visible)
+                                Dim frm As T = Application.OpenForms.OfType(Of T)().FirstOrDefault(Function(f) f.Visible AndAlso (title Is Nothing OrElse f.Text = title))
                                 If frm IsNot Nothing Then
                                     tm.Stop()
                                     act(frm)
@@ -51,9 +51,33 @@ Friend Module Ui
     End Sub
 
     ''' <summary>
-    ''' The main window, shown as at a start after the agreement was accepted.
+    ''' The colour that the last answered colour dialog was given.
     ''' </summary>
-    Public Function ShowMain() As Form1
+    Public PickedColor As Color
+
+    ''' <summary>
+    ''' Answers the next colour dialog by clicking its coloured swatch number index, then OK.
+    ''' </summary>
+    Public Function AnswerColor(ByVal index As Integer) As System.Windows.Forms.Timer
+        Return Answer(Of Form)(Sub(dlg)
+                                   Dim swatch As Control = dlg.Controls.Cast(Of Control)().First(Function(c) c.GetType().Name = "BaseColorControl").Controls.Cast(Of Control)().Where(Function(c) Not SwatchColor(c).Equals(Color.White)).ElementAt(index)
+                                   PickedColor = SwatchColor(swatch)
+                                   swatch.GetType().GetMethod("OnClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(swatch, New Object() {EventArgs.Empty})
+                                   dlg.Controls.OfType(Of Button)().First(Function(b) b.Text = "OK").PerformClick()
+                               End Sub, "Color")
+    End Function
+
+    Private Function SwatchColor(ByVal c As Control) As Color
+        Dim colour = c.GetType().GetProperty("InternalColor")
+        Return If(colour Is Nothing, Color.White, CType(colour.GetValue(c), Color))
+    End Function
+
+    ''' <summary>
+    ''' The main window, shown as at a start after the agreement was accepted, with no search
+    ''' history unless kept from the last run.
+    ''' </summary>
+    Public Function ShowMain(Optional ByVal keepHistory As Boolean = False) As Form1
+        If Not keepHistory Then Global.LogReceiverOPH.My.MySettings.Default.SearchHistory = ""
         SetAccepted(True)
         Dim frm As New Form1
         frm.Show()
