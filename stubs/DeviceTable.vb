@@ -1,3 +1,4 @@
+' Stand-in (see the README): the device table of plugged-in stand-in scanners.
 Imports System.IO
 
 ''' <summary>

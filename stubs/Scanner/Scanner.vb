@@ -1,3 +1,4 @@
+' Stand-in (see the README): a console program that plays one handheld scanner.
 Imports System.Drawing
 Imports System.IO
 Imports System.Net

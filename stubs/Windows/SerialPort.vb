@@ -1,3 +1,4 @@
+' Stand-in (see the README) for the serial-port driver, compiled into the program off Windows.
 Imports System.IO
 Imports System.IO.Ports
 Imports System.Net.Sockets
