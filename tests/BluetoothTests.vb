@@ -7,18 +7,11 @@ Public Class BluetoothTests
     ''' (COM8) opened with the log start command and connected; closes both afterwards.
     ''' </summary>
     Private Shared Sub WithBluetoothScanner(ByVal test As Action(Of Form1, ScannerPeer))
-        Using scanner As New ScannerPeer("COM8", "BT", "654321")
-            Dim frm As Form1 = ShowMain()
-            Try
-                frm.CB_Bluetooth.Checked = True
-                scanner.Accept()
-                Assert.Equal(LogStart, scanner.Read(LogStart.Length))
-                WaitFor(Function() frm.LabelConnect.Enabled, "connected once DSR rises")
-                test(frm, scanner)
-            Finally
-                frm.Close()
-            End Try
-        End Using
+        WithScanner("BT", Sub(frm, scanner)
+                              Assert.Equal(LogStart, scanner.Read(LogStart.Length))
+                              WaitFor(Function() frm.LabelConnect.Enabled, "connected once DSR rises")
+                              test(frm, scanner)
+                          End Sub)
     End Sub
 
     <Fact>

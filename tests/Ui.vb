@@ -90,10 +90,19 @@ Friend Module Ui
     ''' opened; closes both afterwards.
     ''' </summary>
     Public Sub WithUsbScanner(ByVal test As Action(Of Form1, ScannerPeer))
-        Using scanner As New ScannerPeer("COM7", "USB", "123456")
+        WithScanner("USB", test)
+    End Sub
+
+    ''' <summary>
+    ''' Runs a test on the main window with a stand-in scanner's port opened, USB on COM7 or BT on
+    ''' COM8, by ticking its check box; closes both afterwards.
+    ''' </summary>
+    Public Sub WithScanner(ByVal type As String, ByVal test As Action(Of Form1, ScannerPeer))
+        Dim bluetooth As Boolean = (type = "BT")
+        Using scanner As New ScannerPeer(If(bluetooth, "COM8", "COM7"), type, If(bluetooth, "654321", "123456"))
             Dim frm As Form1 = ShowMain()
             Try
-                frm.CB_Usb.Checked = True
+                If bluetooth Then frm.CB_Bluetooth.Checked = True Else frm.CB_Usb.Checked = True
                 scanner.Accept()
                 test(frm, scanner)
             Finally
