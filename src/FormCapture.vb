@@ -210,7 +210,7 @@ Public Class FormCapture
         Dim Folder = System.Environment.GetFolderPath(Environment.SpecialFolder.MyPictures)
         ' If the Pictures folder is missing, nothing is saved and no error is shown.
         If System.IO.Directory.Exists(Folder) Then
-            Folder = Folder + "\" + "LogReceiverOPH"
+            Folder = System.IO.Path.Combine(Folder, "LogReceiverOPH")
             If Not System.IO.Directory.Exists(Folder) Then
                 System.IO.Directory.CreateDirectory(Folder)
             End If
@@ -220,7 +220,7 @@ Public Class FormCapture
             ' overwrite each other.
             Dim strFilename = dtNow.ToString("yyyyMMddHHmmss") + dtNow.Millisecond.ToString("d3")
 
-            PictureBoxScreen.Image.Save(Folder & "\" + strFilename + ".png", ImageFormat.Png)
+            PictureBoxScreen.Image.Save(System.IO.Path.Combine(Folder, strFilename + ".png"), ImageFormat.Png)
         End If
     End Sub
 
