@@ -28,7 +28,7 @@ Public Class BluetoothTests
     End Sub
 
     <Fact>
-    Public Sub CaptureWindowShowsFramesAndBlanksOnDisconnect()
+    Public Sub CaptureWindowShowsFramesSavesThemAsPngsAndBlanksOnDisconnect()
         WithBluetoothScanner(Sub(frm, scanner)
                                  ' The capture window reopens the port with the capture start command.
                                  frm.ButtonCapture.PerformClick()
@@ -39,25 +39,59 @@ Public Class BluetoothTests
                                  scanner.Accept()
                                  Assert.Equal(CaptureStart, scanner.Read(CaptureStart.Length))
                                  Dim capture As FormCapture = Application.OpenForms.OfType(Of FormCapture)().Single()
-
-                                 ' One segment of all 160 rows, 128 pixels a row in RGB order: red above, blue below.
-                                 Dim body As New List(Of Byte)
-                                 body.AddRange(BitConverter.GetBytes(1US))
-                                 body.AddRange(BitConverter.GetBytes(1US))
-                                 body.AddRange(BitConverter.GetBytes(&HFFFFUS))
-                                 body.AddRange(BitConverter.GetBytes(0US))
-                                 body.AddRange(BitConverter.GetBytes(160US))
-                                 For y As Integer = 0 To 159
-                                     For x As Integer = 0 To 127
-                                         body.AddRange(If(y < 80, {CByte(255), CByte(0), CByte(0)}, {CByte(0), CByte(0), CByte(255)}))
-                                     Next
-                                 Next
-                                 Dim record = BitConverter.GetBytes(CShort(body.Count \ 2)).Concat(body).ToArray()
-                                 scanner.SendFrame(ScannerPeer.Frame(0, 0, record))
                                  Dim screen = CType(capture.PictureBoxScreen.Image, Bitmap)
-                                 WaitFor(Function() screen.GetPixel(10, 10).ToArgb() = Color.Red.ToArgb(), "red shown")
-                                 Assert.Equal(Color.Blue.ToArgb(), screen.GetPixel(10, 150).ToArgb())
+
+                                 ' One segment of all 160 rows, 128 pixels a row in RGB order: top above row 80, bottom below.
+                                 Dim sendScreen = Sub(top As Color, bottom As Color)
+                                                      Dim body As New List(Of Byte)
+                                                      body.AddRange(BitConverter.GetBytes(1US))
+                                                      body.AddRange(BitConverter.GetBytes(1US))
+                                                      body.AddRange(BitConverter.GetBytes(&HFFFFUS))
+                                                      body.AddRange(BitConverter.GetBytes(0US))
+                                                      body.AddRange(BitConverter.GetBytes(160US))
+                                                      For y As Integer = 0 To 159
+                                                          Dim c = If(y < 80, top, bottom)
+                                                          For x As Integer = 0 To 127
+                                                              body.AddRange({c.R, c.G, c.B})
+                                                          Next
+                                                      Next
+                                                      Dim record = BitConverter.GetBytes(CShort(body.Count \ 2)).Concat(body).ToArray()
+                                                      scanner.SendFrame(ScannerPeer.Frame(0, 0, record))
+                                                      WaitFor(Function() screen.GetPixel(10, 10).ToArgb() = top.ToArgb(), "top shown")
+                                                      Assert.Equal(bottom.ToArgb(), screen.GetPixel(10, 150).ToArgb())
+                                                  End Sub
+                                 sendScreen(Color.Red, Color.Blue)
                                  Assert.Equal(0, frm.DataGridView1.Rows.Count)
+
+                                 ' The camera and the movie save into <Pictures>/LogReceiverOPH; here Pictures is a
+                                 ' temporary folder named in the XDG user-dirs file that Mono reads.
+                                 Dim config = IO.Path.Combine(IO.Path.GetTempPath(), IO.Path.GetRandomFileName())
+                                 Dim pictures = IO.Path.Combine(config, "Pictures")
+                                 IO.Directory.CreateDirectory(config)
+                                 IO.File.WriteAllText(IO.Path.Combine(config, "user-dirs.dirs"), "XDG_PICTURES_DIR=""" & pictures & """" & vbLf)
+                                 Dim oldConfig = Environment.GetEnvironmentVariable("XDG_CONFIG_HOME")
+                                 Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", config)
+                                 Try
+                                     capture.Button_Camera.PerformClick()
+                                     Assert.False(IO.Directory.Exists(pictures), "nothing is saved without a Pictures folder")
+                                     IO.Directory.CreateDirectory(pictures)
+                                     Dim saved = Function() IO.Directory.GetFiles(IO.Path.Combine(pictures, "LogReceiverOPH"), "*.png")
+                                     capture.Button_Camera.PerformClick()
+                                     Using png As New Bitmap(saved().Single())
+                                         Assert.Equal(Color.Red.ToArgb(), png.GetPixel(10, 10).ToArgb())
+                                         Assert.Equal(Color.Blue.ToArgb(), png.GetPixel(10, 150).ToArgb())
+                                     End Using
+
+                                     capture.Button_Movie.PerformClick()
+                                     sendScreen(Color.Lime, Color.Red)
+                                     WaitFor(Function() saved().Length = 2, "a PNG for the update while the movie is on")
+                                     capture.Button_MovieRec.PerformClick()
+                                     sendScreen(Color.Red, Color.Blue)
+                                     Assert.Equal(2, saved().Length)
+                                 Finally
+                                     Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", oldConfig)
+                                     IO.Directory.Delete(config, True)
+                                 End Try
 
                                  scanner.Dispose()
                                  WaitFor(Function() screen.GetPixel(10, 10).ToArgb() = Color.Black.ToArgb(), "blanked on disconnect")

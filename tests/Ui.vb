@@ -105,6 +105,12 @@ Friend Module Ui
                 If bluetooth Then frm.CB_Bluetooth.Checked = True Else frm.CB_Usb.Checked = True
                 scanner.Accept()
                 test(frm, scanner)
+            Catch
+                ' On a failure the scanner is unplugged while the window is open; otherwise its link would
+                ' report to the closed window from the reader thread and end the whole run.
+                scanner.Dispose()
+                Pump(500)
+                Throw
             Finally
                 frm.Close()
             End Try
