@@ -153,8 +153,8 @@ Public Class ComportManager
     End Sub
     ' Thread function: discovery and detection of COM ports
     Private Sub UpdataThread(ByVal param As UpdatePortParams)
-        ' The lock is held while events are raised, and Invoke blocks this thread until the UI
-        ' handler returns.
+        ' The lock is held while events are raised; they are posted to the UI thread without
+        ' waiting, since that thread may itself be waiting for the lock.
         SyncLock syncCurrentPorts
             ' Parsed as (Not bRemove) Or bForceUpdate, so a forced update always searches, even
             ' when bRemove is set.
@@ -376,14 +376,16 @@ Public Class ComportManager
                                 Dim Descriptor As String = ""
                                 Dim SerialNumber As String = ""
                                 Dim cli As New BluetoothClient
-                                ' Every connected device overwrites Descriptor, so the last
-                                ' connected one found wins.
+                                ' Every connected device overwrites Descriptor until a scanner is
+                                ' found, so the first connected scanner wins.
                                 Dim btInfoList() As BluetoothDeviceInfo = cli.DiscoverDevices(10, True, False, False)
+                                cli.Dispose()
                                 For Each d As BluetoothDeviceInfo In btInfoList
                                     If d.Connected Then
                                         Descriptor = d.DeviceName
                                         If Descriptor.StartsWith("OPH-5000i[") Then
                                             SerialNumber = Descriptor.Substring(10, 6)
+                                            Exit For
                                         End If
                                     End If
                                 Next
@@ -396,6 +398,8 @@ Public Class ComportManager
                     End If
                 End If
             Next
+            devices.Dispose()
+            deviceGlobal.Dispose()
         Catch
             ' Any failure during enumeration makes the whole result Nothing rather than a partial
             ' list.
@@ -421,7 +425,7 @@ Public Class ComportManager
     Private Delegate Sub delegateConnectedEventInUiThread(e As ConnectedEventArgs)
     Private Sub Comport_ConnectedEvent(e As ConnectedEventArgs)
         ' This function must run in main thread
-        _UserForm.Invoke(New delegateConnectedEventInUiThread(AddressOf ConnectedEventInUiThread), e)
+        _UserForm.BeginInvoke(New delegateConnectedEventInUiThread(AddressOf ConnectedEventInUiThread), e)
     End Sub
     Private Sub ConnectedEventInUiThread(e As ConnectedEventArgs)
         RaiseEvent ConnectedEvent(Me, e)
@@ -442,8 +446,9 @@ Public Class ComportManager
                 Dim scans As ArrayList = SearchScannerPorts()
                 Dim Descriptor As String = ""
                 Dim SerialNumber As String = ""
-                ' There is no Exit For, so the last entry with this port name supplies the values.
-                For Each sc As ScannerPort In scans
+                ' There is no Exit For, so the last entry with this port name supplies the values. A
+                ' failed search (Nothing) is taken as no entries and leaves both empty.
+                For Each sc As ScannerPort In If(scans, New ArrayList)
                     If sc.Port = e.Port.portName Then
                         Descriptor = sc.Descriptor
                         SerialNumber = sc.SerialNumber
@@ -477,7 +482,7 @@ Public Class ComportManager
     Private Delegate Sub delegateDisconnectedEventInUiThread(e As DisconnectedEventArgs)
     Private Sub Comport_DisconnectedEvent(e As DisconnectedEventArgs)
         ' See BTChangedEvent()
-        _UserForm.Invoke(New delegateDisconnectedEventInUiThread(AddressOf DisconnectedEventInUiThread), e)
+        _UserForm.BeginInvoke(New delegateDisconnectedEventInUiThread(AddressOf DisconnectedEventInUiThread), e)
     End Sub
     Private Sub DisconnectedEventInUiThread(e As DisconnectedEventArgs)
         RaiseEvent DisconnectedEvent(Me, e)

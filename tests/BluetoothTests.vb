@@ -16,15 +16,37 @@ Public Class BluetoothTests
 
     <Fact>
     Public Sub TickingBluetoothOpensThePortLabelsRowsWithTheSerialAndMessage8001UnticksIt()
-        WithBluetoothScanner(Sub(frm, scanner)
-                                 scanner.SendFrame(ScannerPeer.Frame(0, 0, ScannerPeer.Record(5, 1, 1000, "Over the air", False)))
-                                 WaitFor(Function() frm.DataGridView1.Rows.Count = 1, "one row")
-                                 Assert.Equal("654321_0000005", GridRows(frm)(0)(1))
+        ' A headset is connected beside the scanner; it has no COM port.
+        Dim headset As String = IO.Path.Combine(DeviceTable.Folder, "HEADSET.txt")
+        Dim unreadable As String = IO.Path.Combine(DeviceTable.Folder, "COM9.txt")
+        IO.Directory.CreateDirectory(DeviceTable.Folder)
+        IO.File.WriteAllLines(headset, {"Port=", "Type=BT", "DeviceID=BTHENUM\{0000111E-0000-1000-8000-00805F9B34FB}_LOCALMFG&0002\7&1&0&112233445566_C00000000", "HardwareID=BTHENUM\{0000111E-0000-1000-8000-00805F9B34FB}_LOCALMFG&0002", "Name=Headset", "DeviceName=Headset"})
+        Try
+            WithBluetoothScanner(Sub(frm, scanner)
+                                     Assert.Equal("OPH-5000i[654321]", CType(frm.ComportMngr.openedPorts(0), ComportManager.OpenedPort).Descriptor)
+                                     scanner.SendFrame(ScannerPeer.Frame(0, 0, ScannerPeer.Record(5, 1, 1000, "Over the air", False)))
+                                     WaitFor(Function() frm.DataGridView1.Rows.Count = 1, "one row")
+                                     Assert.Equal("654321_0000005", GridRows(frm)(0)(1))
 
-                                 SendMessage(frm, &H8001, IntPtr.Zero, IntPtr.Zero)
-                                 Assert.False(frm.CB_Bluetooth.Checked)
-                                 WaitFor(Function() scanner.Closed(), "port closed")
-                             End Sub)
+                                     SendMessage(frm, &H8001, IntPtr.Zero, IntPtr.Zero)
+                                     Assert.False(frm.CB_Bluetooth.Checked)
+                                     WaitFor(Function() scanner.Closed(), "port closed")
+                                     WaitFor(Function() Not frm.LabelConnect.Enabled, "disconnected")
+
+                                     ' Ticked again; once the port is open, a device whose properties can't be read
+                                     ' makes the search at the connection fail: the connection is still reported.
+                                     frm.CB_Bluetooth.Checked = True
+                                     Assert.True(Threading.SpinWait.SpinUntil(Function() frm.ComportMngr.openedPorts.Count > 0, 10000))
+                                     IO.File.WriteAllLines(unreadable, {"Port=COM9", "Type=USB"})
+                                     scanner.Accept()
+                                     WaitFor(Function() frm.LabelConnect.Enabled, "connected again")
+                                     scanner.Dispose()
+                                     WaitFor(Function() Not frm.LabelConnect.Enabled, "disconnected on unplugging")
+                                 End Sub)
+        Finally
+            IO.File.Delete(headset)
+            IO.File.Delete(unreadable)
+        End Try
     End Sub
 
     <Fact>

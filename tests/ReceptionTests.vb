@@ -9,6 +9,16 @@ Public Class ReceptionTests
                            WaitFor(Function() scanner.Closed(), "port closed")
                            WaitFor(Function() Not frm.LabelConnect.Enabled, "CONNECTED cleared")
                            Assert.Empty(frm.ComportMngr.openedPorts)
+
+                           ' Ticked again while the window reads the opened ports without pumping, as SCREEN
+                           ' CAPTURE does: the update must not hold the list while it waits on the window.
+                           frm.CB_Usb.Checked = True
+                           Dim ui As Threading.Thread = Threading.Thread.CurrentThread
+                           Using watchdog As New Threading.Timer(Sub() ui.Interrupt(), Nothing, 10000, Threading.Timeout.Infinite)
+                               Assert.True(Threading.SpinWait.SpinUntil(Function() frm.ComportMngr.openedPorts.Count > 0, 10000))
+                           End Using
+                           scanner.Accept()
+                           WaitFor(Function() frm.LabelConnect.Enabled, "CONNECTED shown again")
                        End Sub)
     End Sub
 

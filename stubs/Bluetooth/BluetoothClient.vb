@@ -14,6 +14,12 @@ Namespace InTheHand.Net.Sockets
             Next
             Return found.ToArray()
         End Function
+
+        ''' <summary>
+        ''' Holds no radio to release.
+        ''' </summary>
+        Public Sub Dispose()
+        End Sub
     End Class
 
     Public Class BluetoothDeviceInfo

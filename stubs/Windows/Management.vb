@@ -17,10 +17,19 @@ Friend Class ManagementClass
         End If
         Return devices
     End Function
+
+    ''' <summary>
+    ''' Holds nothing to release.
+    ''' </summary>
+    Public Sub Dispose()
+    End Sub
 End Class
 
 Friend Class ManagementObjectCollection
     Inherits List(Of ManagementObject)
+
+    Public Sub Dispose()
+    End Sub
 End Class
 
 Friend Class ManagementObject
