@@ -281,6 +281,15 @@ Public Class Comport
                 End If
                 StartDone = True
 
+                ' A length that could never fit the buffer (line noise) is dropped like a frame
+                ' without its end mark.
+                If (DataLength + 1) * 2 > MAXPACKETLENGTH Then
+                    StartDone = False
+                    StartMarkVersion = ProtocolVersion.UNKNOWN
+                    ByteBuf.Clear()
+                    Return
+                End If
+
                 ' The payload is DataLength*2 bytes, followed by the 2-byte FE FF end mark.
                 ' Example: DataLength 3 needs 6 + 2 = 8 bytes.
                 If ByteBuf.Length < (DataLength + 1) * 2 Then
@@ -307,21 +316,23 @@ Public Class Comport
                 ' along with the buffer.
                 ByteBuf.Clear()
                 StartDone = False
+                ' The frame's version and terminal ID are taken under the lock, before the next
+                ' header can change them.
+                Ev = New ReceivedEventArgs
+                Ev.Version = StartMarkVersion
+                Ev.TerminalID = TerminalID
+                StartMarkVersion = ProtocolVersion.UNKNOWN
             Catch
                 Return
             End Try
         End SyncLock
         ' Raised after the lock is released, so handlers run without holding the buffer lock.
-        Ev = New ReceivedEventArgs
-        Ev.Version = StartMarkVersion
         Ev.Port = Me
-        Ev.TerminalID = TerminalID
         ' This is only a flag for the handler. The event itself is raised on the serial port's
         ' event thread.
         Ev.EventInUiThread = bRaiseEventInUiThread
         Ev.Message = myBuf
         RaiseEvent _ReceivedEvent(Ev)
-        StartMarkVersion = ProtocolVersion.UNKNOWN
     End Sub
 
     Private Sub portObj_PinChanged(ByVal sender As Object, ByVal e As System.IO.Ports.SerialPinChangedEventArgs) Handles portObj.PinChanged

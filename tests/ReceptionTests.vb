@@ -59,6 +59,9 @@ Public Class ReceptionTests
                            broken(broken.Length - 1) = 0
                            scanner.Send(broken)
                            Pump(300)
+                           ' So is a header whose length could never fit the buffer, as line noise gives.
+                           scanner.Send({&HFA, &HFB, &HFC, &HFD, &HFF, &HFF})
+                           Pump(200)
                            Assert.Equal(ScannerPeer.Ack, scanner.SendFrame(ScannerPeer.Frame(0, 0, ScannerPeer.Record(2, 1, 1000, "Next", False))))
                            WaitFor(Function() frm.DataGridView1.Rows.Count = 2, "two rows")
                            Assert.Equal({"Split", "Next"}, GridRows(frm).Select(Function(r) r(5)))
