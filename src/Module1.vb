@@ -60,9 +60,10 @@ Module Module1
         stream.Dispose()
 
         ' Drops the last field and trims, e.g. "C:\Tools\AppLoad.exe %1" loses "%1" (2 chars),
-        ' giving "C:\Tools\AppLoad.exe". The command must not be empty; callers check this.
+        ' giving "C:\Tools\AppLoad.exe"; a command of one field is the path itself. The command
+        ' must not be empty; callers check this.
         Return command.Substring(0, command.Length _
-            - args(args.Length() - 1).Length).Trim
+            - If(args.Length() > 1, args(args.Length() - 1).Length, 0)).Trim
     End Function
 
     Friend Function FindAssociatedCommand(ByVal extName As String) _
@@ -120,7 +121,7 @@ Module Module1
         If (extra.Length() = 0) Then
             ' An empty verb means the type's default verb: the first in its comma list, else
             ' "open".
-            extra = GetDefaultValueFromClassesRoot(fileType + "shell").Split(","c)(0)
+            extra = GetDefaultValueFromClassesRoot(fileType + "\shell").Split(","c)(0)
             If (extra.Length() = 0) Then
                 extra = "open"
             End If

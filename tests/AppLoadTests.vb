@@ -5,6 +5,7 @@ Public Class AppLoadTests
     <Fact>
     Public Sub GetPathFromCommandDropsTheLastArgument()
         Assert.Equal("C:\Tools\AppLoad.exe", GetPathFromCommand("C:\Tools\AppLoad.exe %1"))
+        Assert.Equal("C:\Tools\AppLoad.exe", GetPathFromCommand("C:\Tools\AppLoad.exe"))
         Assert.Equal("/opt/app loader/AppLoad.exe", GetPathFromCommand("/opt/app loader/AppLoad.exe ""%1"""))
     End Sub
 
