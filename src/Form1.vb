@@ -247,7 +247,8 @@ Public Class Form1
     Protected Overrides Sub WndProc(ByRef m As Message)
         ' The base handler runs first so that the default processing of every message is kept.
         MyBase.WndProc(m)
-        If m.Msg = WM_DEVICECHANGE Then
+        ' ComportMngr is Nothing while the agreement is shown at the first start.
+        If m.Msg = WM_DEVICECHANGE AndAlso ComportMngr IsNot Nothing Then
             ComportMngr.onDeviceChanged(m)
         ElseIf m.Msg = WM_APP_DISABLE_BLUETOOTH Then
             ' Unchecking raises CB_Bluetooth_CheckedChanged, which turns Bluetooth off in

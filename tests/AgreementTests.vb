@@ -3,15 +3,23 @@ Public Class AgreementTests
     Public Sub FirstStartNeedsAgreeBeforeContinueAndStoresTheAcceptance()
         SetAccepted(False)
         Dim continueBeforeAgree As Boolean = True
+        Dim deviceChange As Exception = Nothing
+        Dim frm As New Form1
         Dim tm = Answer(Of Form2)(Sub(dlg)
                                       continueBeforeAgree = dlg.BT_Continue.Enabled
+                                      ' A device plugged in while the agreement is shown.
+                                      Try
+                                          SendMessage(frm, &H219, New IntPtr(&H8000), IntPtr.Zero)
+                                      Catch ex As Exception
+                                          deviceChange = ex
+                                      End Try
                                       dlg.RB_Agree.Checked = True
                                       dlg.BT_Continue.PerformClick()
                                   End Sub)
-        Dim frm As New Form1
         frm.Show()
         Try
             Assert.False(continueBeforeAgree)
+            Assert.Null(deviceChange)
             Assert.False(frm.IsDisposed)
             Global.LogReceiverOPH.My.MySettings.Default.Reload()
             Assert.True(Global.LogReceiverOPH.My.MySettings.Default.AcceptEULA)
