@@ -313,11 +313,11 @@ Public Class ComportManager
 #Region "Private functions"
     Private Function SearchScannerPorts() As ArrayList
         ' Fetch Windows device list
-        Dim bWin7Bluetooth As Object = False
+        Dim bWin7Bluetooth As Boolean = False
         ' Takes the first COMn in the friendly name, for example "USB Serial Device (COM5)" gives
         ' "COM5".
-        Dim PortRegex As Object = New Regex("(COM\d+)")
-        Dim ScannerList As Object = New ArrayList
+        Dim PortRegex As New Regex("(COM\d+)")
+        Dim ScannerList As New ArrayList
         Dim deviceList As ArrayList = Win32DeviceMgmt.GetAllCOMPorts()
         Try
             ' Get whole device list

@@ -101,7 +101,7 @@ Public Class Comport
         Private _buf() As Byte
         Private _length As Integer
 
-        Public Sub New(ByVal length As Object)
+        Public Sub New(ByVal length As Integer)
             ReDim _buf(length)
             _length = 0
         End Sub
@@ -228,7 +228,7 @@ Public Class Comport
                 ' The header is parsed only until one has been consumed. After that, StartDone
                 ' skips parsing for later chunks of the same frame.
                 If StartDone = False Then
-                    Dim pos As Object = ByteBuf.IndexOf(&HFA)
+                    Dim pos As Integer = ByteBuf.IndexOf(&HFA)
                     If pos >= 0 Then
                         ' Bytes before the start mark are discarded.
                         ByteBuf.Remove(pos)
