@@ -227,7 +227,7 @@ Public Class Form1
             Dim AppSearchs As ArrayList
 
             Using Stream As Stream = New MemoryStream(SerializedBytes)
-                Using reader As Object = System.Xml.XmlReader.Create(Stream)
+                Using reader As System.Xml.XmlReader = System.Xml.XmlReader.Create(Stream)
                     AppSearchs = SearchSettingsSerializer.Deserialize(reader)
                 End Using
             End Using
@@ -269,8 +269,8 @@ Public Class Form1
     Private Sub ComportMngr_DisconectedEvent(sender As Object, e As DisconnectedEventArgs) Handles ComportMngr.DisconnectedEvent
         If e.Port IsNot Nothing AndAlso CurrentCaptures(e.Port.portName) IsNot Nothing Then
             Dim list As Hashtable = CurrentCaptures(e.Port.portName)
-            If list(CType("Capture", String)) = True Then
-                Dim captureForm As FormCapture = list(CType("CaptureForm", String))
+            If list("Capture") = True Then
+                Dim captureForm As FormCapture = list("CaptureForm")
                 Dim currentMessage As Byte() = {}
                 captureForm.UpdateImage("", currentMessage)
             End If
@@ -369,8 +369,8 @@ Public Class Form1
                     Else
                         If Not CurrentCaptures(e.Port.portName) Is Nothing Then
                             Dim list As Hashtable = CurrentCaptures(e.Port.portName)
-                            If list(CType("Capture", String)) = True Then
-                                Dim captureForm As FormCapture = list(CType("CaptureForm", String))
+                            If list("Capture") = True Then
+                                Dim captureForm As FormCapture = list("CaptureForm")
                                 captureForm.UpdateImage(port, e.Message)
                             End If
                         End If
@@ -905,12 +905,12 @@ Public Class Form1
                     frmChild.PortName = port.Com.portName
                     frmChild.MainForm = Me
                     Dim tmphash As New Hashtable()
-                    tmphash(CType("CaptureForm", String)) = frmChild
-                    tmphash(CType("Capture", String)) = True
+                    tmphash("CaptureForm") = frmChild
+                    tmphash("Capture") = True
                     CurrentCaptures(port.Com.portName) = tmphash
                     frmChild.Show()
                 Else             'already existed?
-                    Dim frmChild As FormCapture = CType((CType(CurrentCaptures(port.Com.portName), Hashtable))(CType("CaptureForm", String)), FormCapture)
+                    Dim frmChild As FormCapture = CType(CType(CurrentCaptures(port.Com.portName), Hashtable)("CaptureForm"), FormCapture)
                     If frmChild.WindowState = FormWindowState.Minimized Then
                         frmChild.WindowState = FormWindowState.Normal
                     End If

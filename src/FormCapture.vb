@@ -63,7 +63,7 @@ Public Class FormCapture
                     Message(I + 2) = ch
                 Next
 
-                Array.Copy(Message, pos, BitmapCaptureArray, posX * 128 * 3, sizeY * 128 * 3)
+                Array.Copy(Message, pos, BitmapCaptureArray, posX * 128 * 3, len)
                 pos = pos + len
                 FrameCount = FrameCount + 1
             Loop
@@ -72,7 +72,7 @@ Public Class FormCapture
             'Bitmap clear and copy return Garbage. Graphics.Clear & DrawImage method is used.
             Dim bmpCapture As New Bitmap(128, 160, PixelFormat.Format24bppRgb)
             Dim bits As BitmapData = bmpCapture.LockBits(New Rectangle(0, 0, 128, 160), ImageLockMode.WriteOnly, PixelFormat.Format24bppRgb)
-            Marshal.Copy(BitmapCaptureArray, 0, bits.Scan0, 61440)
+            Marshal.Copy(BitmapCaptureArray, 0, bits.Scan0, BitmapCaptureArray.Length)
             bmpCapture.UnlockBits(bits)
 
             ' Nearest-neighbour sampling with half-pixel offset keeps device pixels as sharp
@@ -106,13 +106,9 @@ Public Class FormCapture
         PictureBoxScreen.Image = canvas
         ' CurrentCaptures must already hold a Hashtable with a "Capture" key for this port.
         If Not CType(MainForm.CurrentCaptures(PortName), Hashtable)("Capture") Then
-            Dim CodeChar As Char = ""
-            CodeChar = "⏵"
-            BT_Play.Text = CodeChar
+            BT_Play.Text = "⏵"
         Else
-            Dim CodeChar As Char = ""
-            CodeChar = "⏸"
-            BT_Play.Text = CodeChar
+            BT_Play.Text = "⏸"
             ' add port name to capture list
             Comport.AddCaputurePort(PortName)
 
@@ -133,16 +129,12 @@ Public Class FormCapture
     Private Sub BT_Play_Click(sender As Object, e As EventArgs) Handles BT_Play.Click
         Dim state As Hashtable = MainForm.CurrentCaptures(PortName)
         If Not state("Capture") Then
-            Dim CodeChar As Char = ""
-            CodeChar = "⏸"
-            BT_Play.Text = CodeChar
+            BT_Play.Text = "⏸"
             state("Capture") = True
             MainForm.CurrentCaptures(PortName) = state
             Comport.AddCaputurePort(PortName)
         Else
-            Dim CodeChar As Char = ""
-            CodeChar = "⏵"
-            BT_Play.Text = CodeChar
+            BT_Play.Text = "⏵"
             state("Capture") = False
             MainForm.CurrentCaptures(PortName) = state
             Comport.RemoveCaputurePort(PortName)
@@ -193,7 +185,7 @@ Public Class FormCapture
         'Bitmap clear and copy return Garbage. Graphics.Clear & DrawImage method is used.
         Dim bmpCapture As New Bitmap(128, 160, PixelFormat.Format24bppRgb)
         Dim bits As BitmapData = bmpCapture.LockBits(New Rectangle(0, 0, 128, 160), ImageLockMode.WriteOnly, PixelFormat.Format24bppRgb)
-        Marshal.Copy(BitmapCaptureArray, 0, bits.Scan0, 61440)
+        Marshal.Copy(BitmapCaptureArray, 0, bits.Scan0, BitmapCaptureArray.Length)
         bmpCapture.UnlockBits(bits)
 
         g.PixelOffsetMode = Drawing2D.PixelOffsetMode.Half

@@ -51,10 +51,8 @@ Module Module1
             .Delimiters = {" "}
             .HasFieldsEnclosedInQuotes = False
 
-            Dim parser_ As Microsoft.VisualBasic.FileIO.TextFieldParser = _
-                parser
-            args = parser_.ReadFields
-            parser_.Dispose()
+            args = .ReadFields
+            .Dispose()
         End With
         reader.Dispose()
         stream.Dispose()
