@@ -469,7 +469,7 @@ Public Class Form1
     ''' Resuming disables the button until every buffered record has been replayed, so a second
     ''' click cannot arrive mid-replay.
     ''' </summary>
-    Private Sub Button1_Click(sender As Object, e As EventArgs) Handles ButtonPause.Click
+    Private Sub ButtonPause_Click(sender As Object, e As EventArgs) Handles ButtonPause.Click
         NowPaused = Not NowPaused
         If NowPaused Then
             ButtonPause.BackColor = Drawing.Color.DarkGray
@@ -708,7 +708,7 @@ Public Class Form1
     Private Sub DataGridView1_CellDoubleClick(sender As Object, e As DataGridViewCellEventArgs) Handles DataGridView1.CellDoubleClick
         If e.RowIndex >= 0 Then
             Dim dlg As New FormEdit
-            dlg.LB_No.Text = "No:" & DataGridView1(0, e.RowIndex).Value
+            dlg.LB_No.Text = "No:" & DataGridView1(POS_NO, e.RowIndex).Value
             dlg.LB_Tick.Text = DataGridView1(POS_TICK, e.RowIndex).Value
             dlg.TextBox1.Text = DataGridView1(POS_MESSAGE, e.RowIndex).Value
             ' The row colour is shown in the editor only when the Color cell is non-empty. On OK,
