@@ -24,7 +24,7 @@ Public Class BluetoothTests
         Try
             WithBluetoothScanner(Sub(frm, scanner)
                                      Assert.Equal("OPH-5000i[654321]", CType(frm.ComportMngr.openedPorts(0), ComportManager.OpenedPort).Descriptor)
-                                     scanner.SendFrame(ScannerPeer.Frame(0, 0, ScannerPeer.Record(5, 1, 1000, "Over the air", False)))
+                                     scanner.SendFrame(ScannerFrames.Frame(0, 0, ScannerFrames.Record(5, 1, 1000, "Over the air", False)))
                                      WaitFor(Function() frm.DataGridView1.Rows.Count = 1, "one row")
                                      Assert.Equal("654321_0000005", GridRows(frm)(0)(1))
 
@@ -78,7 +78,7 @@ Public Class BluetoothTests
                                                           Next
                                                       Next
                                                       Dim record = BitConverter.GetBytes(CShort(body.Count \ 2)).Concat(body).ToArray()
-                                                      scanner.SendFrame(ScannerPeer.Frame(0, 0, record))
+                                                      scanner.SendFrame(ScannerFrames.Frame(0, 0, record))
                                                       WaitFor(Function() screen.GetPixel(10, 10).ToArgb() = top.ToArgb(), "top shown")
                                                       Assert.Equal(bottom.ToArgb(), screen.GetPixel(10, 150).ToArgb())
                                                   End Sub

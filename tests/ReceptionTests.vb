@@ -25,12 +25,12 @@ Public Class ReceptionTests
     <Fact>
     Public Sub FramesBecomeRowsAndAreAcknowledged()
         WithUsbScanner(Sub(frm, scanner)
-                           Dim v2 = ScannerPeer.Frame(2, &H1234US,
-                               ScannerPeer.Record(41, &H12US, (1UL << 32) + 123456UL, "First", True),
-                               ScannerPeer.Record(42, &HABCDUS, 2000, "Second", True))
-                           Assert.Equal(ScannerPeer.Ack, scanner.SendFrame(v2))
-                           Dim v0 = ScannerPeer.Frame(0, 0, ScannerPeer.Record(43, 1, 5500, "Third", False))
-                           Assert.Equal(ScannerPeer.Ack, scanner.SendFrame(v0))
+                           Dim v2 = ScannerFrames.Frame(2, &H1234US,
+                               ScannerFrames.Record(41, &H12US, (1UL << 32) + 123456UL, "First", True),
+                               ScannerFrames.Record(42, &HABCDUS, 2000, "Second", True))
+                           Assert.Equal(ScannerFrames.Ack, scanner.SendFrame(v2))
+                           Dim v0 = ScannerFrames.Frame(0, 0, ScannerFrames.Record(43, 1, 5500, "Third", False))
+                           Assert.Equal(ScannerFrames.Ack, scanner.SendFrame(v0))
                            WaitFor(Function() frm.DataGridView1.Rows.Count = 3, "three rows")
 
                            Dim rows = GridRows(frm)
@@ -45,24 +45,24 @@ Public Class ReceptionTests
     Public Sub SplitFramesAreJoinedAndBrokenFramesAreDropped()
         WithUsbScanner(Sub(frm, scanner)
                            ' A frame in three reads.
-                           Dim frame = ScannerPeer.Frame(0, 0, ScannerPeer.Record(1, 1, 1000, "Split", False))
+                           Dim frame = ScannerFrames.Frame(0, 0, ScannerFrames.Record(1, 1, 1000, "Split", False))
                            scanner.Send(frame.Take(3).ToArray())
                            Pump(200)
                            scanner.Send(frame.Skip(3).Take(10).ToArray())
                            Pump(200)
-                           Assert.Equal(ScannerPeer.Ack, scanner.SendFrame(frame.Skip(13).ToArray()))
+                           Assert.Equal(ScannerFrames.Ack, scanner.SendFrame(frame.Skip(13).ToArray()))
 
                            ' An unknown start mark and a frame whose end mark is wrong are dropped unanswered.
                            scanner.Send({&HFA, &HFB, &HFC, &H1})
                            Pump(200)
-                           Dim broken = ScannerPeer.Frame(0, 0, ScannerPeer.Record(2, 1, 1000, "Broken", False))
+                           Dim broken = ScannerFrames.Frame(0, 0, ScannerFrames.Record(2, 1, 1000, "Broken", False))
                            broken(broken.Length - 1) = 0
                            scanner.Send(broken)
                            Pump(300)
                            ' So is a header whose length could never fit the buffer, as line noise gives.
                            scanner.Send({&HFA, &HFB, &HFC, &HFD, &HFF, &HFF})
                            Pump(200)
-                           Assert.Equal(ScannerPeer.Ack, scanner.SendFrame(ScannerPeer.Frame(0, 0, ScannerPeer.Record(2, 1, 1000, "Next", False))))
+                           Assert.Equal(ScannerFrames.Ack, scanner.SendFrame(ScannerFrames.Frame(0, 0, ScannerFrames.Record(2, 1, 1000, "Next", False))))
                            WaitFor(Function() frm.DataGridView1.Rows.Count = 2, "two rows")
                            Assert.Equal({"Split", "Next"}, GridRows(frm).Select(Function(r) r(5)))
                            Assert.False(scanner.Stream.DataAvailable)
@@ -72,10 +72,10 @@ Public Class ReceptionTests
     <Fact>
     Public Sub TextIsCleanedRepeatsAreDroppedAndGapsAreMarked()
         WithUsbScanner(Sub(frm, scanner)
-                           Dim first = ScannerPeer.Frame(0, 0, ScannerPeer.Record(7, 1, 1000, "A" & vbCr & "B" & vbLf & "C" & vbTab & "D", False))
+                           Dim first = ScannerFrames.Frame(0, 0, ScannerFrames.Record(7, 1, 1000, "A" & vbCr & "B" & vbLf & "C" & vbTab & "D", False))
                            scanner.SendFrame(first)
                            scanner.SendFrame(first)
-                           scanner.SendFrame(ScannerPeer.Frame(0, 0, ScannerPeer.Record(9, 1, 1000, "After", False)))
+                           scanner.SendFrame(ScannerFrames.Frame(0, 0, ScannerFrames.Record(9, 1, 1000, "After", False)))
                            WaitFor(Function() frm.DataGridView1.Rows.Count = 3, "three rows")
                            Dim rows = GridRows(frm)
                            Assert.Equal({"1", "COM7_0000007", "0001", "1", "", "A←B↓C→D"}, rows(0))

@@ -8,7 +8,6 @@ Imports System.Net.Sockets
 Friend Class ScannerPeer
     Implements IDisposable
 
-    Public Shared ReadOnly Ack As Byte() = {&HFF, &HFF, &H0, &H0, &HFE, &HFF}
     Public ReadOnly Port As String
     Private ReadOnly listener As TcpListener
     Private client As TcpClient
@@ -80,33 +79,4 @@ Friend Class ScannerPeer
         If client IsNot Nothing Then client.Close()
         listener.Stop()
     End Sub
-
-    ''' <summary>
-    ''' A record: word count, sequence, PSW, tick (48 bits from V2 on), text in code page 437
-    ''' padded with NUL to an even length.
-    ''' </summary>
-    Public Shared Function Record(ByVal seq As UInteger, ByVal psw As UShort, ByVal tick As ULong, ByVal text As String, ByVal wideTick As Boolean) As Byte()
-        Dim body As New List(Of Byte)
-        body.AddRange(BitConverter.GetBytes(seq))
-        body.AddRange(BitConverter.GetBytes(psw))
-        body.AddRange(BitConverter.GetBytes(CUInt(tick And &HFFFFFFFFUL)))
-        If wideTick Then body.AddRange(BitConverter.GetBytes(CUShort(tick >> 32)))
-        body.AddRange(System.Text.Encoding.GetEncoding(437).GetBytes(text))
-        If body.Count Mod 2 = 1 Then body.Add(0)
-        Return BitConverter.GetBytes(CShort(body.Count \ 2)).Concat(body).ToArray()
-    End Function
-
-    ''' <summary>
-    ''' A frame: FA FB FC, FD + version, the terminal ID from V2 on, the payload's length in words,
-    ''' the payload, FE FF.
-    ''' </summary>
-    Public Shared Function Frame(ByVal version As Integer, ByVal terminalId As UShort, ByVal ParamArray records As Byte()()) As Byte()
-        Dim payload As Byte() = records.SelectMany(Function(r) r).ToArray()
-        Dim f As New List(Of Byte) From {&HFA, &HFB, &HFC, CByte(&HFD + version)}
-        If version >= 2 Then f.AddRange(BitConverter.GetBytes(terminalId))
-        f.AddRange(BitConverter.GetBytes(CUShort(payload.Length \ 2)))
-        f.AddRange(payload)
-        f.AddRange({CByte(&HFE), CByte(&HFF)})
-        Return f.ToArray()
-    End Function
 End Class

@@ -3,7 +3,6 @@ Imports System.Drawing
 Imports System.IO
 Imports System.Net
 Imports System.Net.Sockets
-Imports System.Text
 Imports System.Threading
 
 ''' <summary>
@@ -13,7 +12,6 @@ Imports System.Threading
 ''' frame and a blank line ends it. Lines typed afterwards are sent the same way. Ctrl+C unplugs it.
 ''' </summary>
 Module Scanner
-    Private ReadOnly Ack As Byte() = {&HFF, &HFF, &H0, &H0, &HFE, &HFF}
     Private version As Integer
     Private terminalId As Integer
     Private imageFile As String
@@ -78,7 +76,7 @@ Module Scanner
                 If line Is Nothing Then Return
             Else
                 Dim fields As String() = line.Split({ControlChars.Tab}, 4)
-                records.AddRange(EncodeRecord(CUInt(fields(0)), Convert.ToUInt16(fields(1), 16), CULng(fields(2)), fields(3)))
+                records.AddRange(Record(CUInt(fields(0)), Convert.ToUInt16(fields(1), 16), CULng(fields(2)), fields(3), version = 2))
             End If
         Loop
     End Sub
@@ -125,33 +123,8 @@ Module Scanner
         Loop
     End Sub
 
-    ''' <summary>
-    ''' Start mark, terminal ID for version 2, payload length in 16-bit words, payload, end mark.
-    ''' </summary>
     Private Function EncodeFrame(ByVal payload As Byte()) As Byte()
-        Dim frame As New List(Of Byte) From {&HFA, &HFB, &HFC, CByte(&HFD + version)}
-        If version = 2 Then frame.AddRange(BitConverter.GetBytes(CUShort(terminalId)))
-        frame.AddRange(BitConverter.GetBytes(CUShort(payload.Length \ 2)))
-        frame.AddRange(payload)
-        frame.AddRange({CByte(&HFE), CByte(&HFF)})
-        Return frame.ToArray()
-    End Function
-
-    ''' <summary>
-    ''' Word count, sequence, PSW, tick (48 bits for version 2), text in code page 437 padded with
-    ''' NUL to an even length. The word count is the record's length in words, less one.
-    ''' </summary>
-    Private Function EncodeRecord(ByVal seq As UInteger, ByVal psw As UShort, ByVal tick As ULong, ByVal text As String) As Byte()
-        Dim body As New List(Of Byte)
-        body.AddRange(BitConverter.GetBytes(seq))
-        body.AddRange(BitConverter.GetBytes(psw))
-        body.AddRange(BitConverter.GetBytes(CUInt(tick And &HFFFFFFFFUL)))
-        If version = 2 Then body.AddRange(BitConverter.GetBytes(CUShort(tick >> 32)))
-        body.AddRange(Encoding.GetEncoding(437).GetBytes(text))
-        If body.Count Mod 2 = 1 Then body.Add(0)
-        Dim record As New List(Of Byte)(BitConverter.GetBytes(CShort(body.Count \ 2)))
-        record.AddRange(body)
-        Return record.ToArray()
+        Return ScannerFrames.Frame(version, CUShort(terminalId), payload)
     End Function
 
     Private captureCount As UShort
